@@ -1,0 +1,26 @@
+Imports System.IO
+Imports Ionic.Zlib
+Namespace GalroRix
+Friend Class CompressionHelper
+
+    ''' <summary>
+    ''' 圧
+    '''	</summary>
+    Public Shared Function DeflateByte(str() As Byte) As Byte()
+        If str Is Nothing Then
+            Return Nothing
+        End If
+        Using output As New MemoryStream()
+            ' DeflateStreamで解凍して下さい↓
+            'GZipStreamでは解凍できません。。。
+            Using input = New DeflateStream(output, CompressionMode.Compress, CompressionLevel.BestSpeed)
+                input.Write(str, 0, str.Length)
+            End Using
+            Return output.ToArray()
+        End Using
+    End Function
+
+
+
+End Class
+End Namespace

@@ -1,0 +1,7 @@
+Namespace GalroRix
+Public Class ConstUri
+
+    Public Shared URISTRING As String = ""
+
+End Class
+End Namespace

@@ -1,0 +1,7 @@
+Namespace GalroRix
+Public Enum TypeEnum
+    Empty = 0
+
+    Main = 1
+End Enum
+End Namespace
