@@ -9,8 +9,8 @@ Imports System.Threading.Tasks.Task
 Namespace GalroRix
 Public Class BasicAuthMessageHandler
     Inherits DelegatingHandler
-    Private Const USERHTTP As String = "<HTTP_USER>"
-    Private Const PASSWORDHTTP As String = "<HTTP_PASSWORD>"
+    Friend Const USERHTTP As String = "<HTTP_USER>"
+    Friend Const PASSWORDHTTP As String = "<HTTP_PASSWORD>"
 
     Protected Overrides Function SendAsync(request As HttpRequestMessage, cancellationToken As CancellationToken) As Task(Of HttpResponseMessage)
         Try

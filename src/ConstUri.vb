@@ -1,7 +1,7 @@
 Namespace GalroRix
 Public Class ConstUri
 
-    Public Shared URISTRING As String = ""
+    Public Shared URISTRING As String = New ReadAppSettings().ReadappSetting_model().UriString
 
 End Class
 End Namespace

@@ -31,7 +31,7 @@ Public Class EnviosPortalHelper
     ''' </summary>
     Public Shared Async Function LanzarEnvioAsync(model As PeticionDeliveries) As Task(Of RespuestaDeliveries)
         Try
-            Dim uriString As String = "https://api.example"
+            Dim uriString As String = ConstUri.URISTRING
             Dim ruta = "/usuarios/accesoPorUsuarioYPasswordDeli"
             ' Every send first requests a bearer token from the same base address.
             Dim Token As String = Await HttpManager.Instance.GetObjectAsync(uriString, ruta, Nothing, Nothing)
@@ -57,11 +57,12 @@ Public Class EnviosPortalHelper
 
     Public Async Function EnviarNotificacion(model As PeticionDeliveries) As Task(Of RespuestaDeliveries)
         Try
-            Dim uriString As String = "https://api.example"
+            Dim uriString As String = ConstUri.URISTRING
             Dim ruta = "/usuarios/accesoPorUsuarioYPasswordDeli"
             Dim Token As String = Await HttpManager.Instance.GetObjectAsync(uriString, ruta, Nothing, Nothing)
             ruta = "/deliveries/simmix360Notifications/enviarNotificacion"
             Dim Respuesta As RespuestaDeliveries = Await GetRespuestaDeliveriesByTokenAsync(uriString, ruta, Token, model)
+            Return Respuesta
         Catch ex As Exception
             Throw
         End Try
@@ -76,12 +77,13 @@ Public Class EnviosPortalHelper
 
     Public Async Function EnviarEmail(model As PeticionDeliveries) As Task(Of RespuestaDeliveries)
         Try
-            Dim uriString As String = "https://api.example"
+            Dim uriString As String = ConstUri.URISTRING
             Dim ruta = "/usuarios/accesoPorUsuarioYPasswordDeli"
             Dim objHttp As New HttpManager
             Dim Token As String = Await objHttp.GetObjectAsync(uriString, ruta, Nothing, Nothing)
             ruta = "/deliveries/email/enviarEmail"
             Dim Respuesta As RespuestaDeliveries = Await GetRespuestaDeliveriesByTokenAsync(uriString, ruta, Token, model)
+            Return Respuesta
         Catch ex As Exception
             Throw
         End Try

@@ -106,7 +106,17 @@ Public Module FicherosRemotosHelper
     Public Sub renombrarFicheroSFTPRemoto(host As String, username As String, password As String,
                                          sourcefile As String, destinationfile As String,
                                          Optional destinationpath As String = "", Optional port As Integer = 22)
-
+        Try
+            Using client As New SftpClient(host, port, username, password)
+                client.Connect()
+                ' With destinationpath the file moves into that folder under its new name.
+                client.RenameFile(sourcefile, If(destinationpath = "", destinationfile, destinationpath.TrimEnd("/"c) & "/" & destinationfile))
+                client.Disconnect()
+            End Using
+        Catch ex As Exception
+            LoggerHelper.Error($"Error renombrando archivo {sourcefile} a {destinationfile} en {host} - {ex.Message}")
+            Throw
+        End Try
     End Sub
 
 
