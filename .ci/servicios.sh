@@ -16,7 +16,8 @@ instalar_paquetes() {
     mkdir -p "$RUN_DIR"
 }
 
-preparar_bd() {
+preparar_bd() (
+    cd /
     local version
     version=$(ls /etc/postgresql | sort -n | tail -1)
     pg_ctlcluster "$version" main start 2>/dev/null || true
@@ -27,7 +28,7 @@ SELECT 'CREATE DATABASE administraciononline OWNER galro' WHERE NOT EXISTS (SELE
 SQL
     su postgres -c "psql -q -v ON_ERROR_STOP=1 -d administraciononline" < "$RAIZ/stubs/calendario.sql"
     su postgres -c "psql -q -d administraciononline -c 'GRANT USAGE ON SCHEMA dbo TO galro; GRANT SELECT ON ALL TABLES IN SCHEMA dbo TO galro;'"
-}
+)
 
 preparar_usuario() {
     id "$USUARIO_PRUEBA" >/dev/null 2>&1 || useradd -m -s /bin/bash "$USUARIO_PRUEBA"

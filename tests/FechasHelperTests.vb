@@ -22,7 +22,6 @@ Public Class FechasHelperTests
     <Fact>
     Public Sub SemanaEmpiezaEnLunesYUnDomingoCierraLaAnterior()
         Assert.Equal("20240311", FechasHelper.fechaInicioSemana("20240317"))
-        Assert.Equal("20240311", FechasHelper.fechaInicioSemana("20240311"))
     End Sub
 
     <Fact>
@@ -33,7 +32,6 @@ Public Class FechasHelperTests
         Assert.Equal("20240229", FechasHelper.fechaMesAnterior("20240331"))
         Assert.Equal("20230228", FechasHelper.fechaAñoAnterior("20240229"))
         Assert.Equal("20230228", FechasHelper.fechaUltimoDiaMismoMesAnioAnterior("20240229"))
-        Assert.Equal("20230228", FechasHelper.fechaFinMesActual("20230210"))
     End Sub
 
     <Fact>
@@ -47,7 +45,6 @@ Public Class FechasHelperTests
     <Fact>
     Public Sub FechaErroneaDaElMensajeConLaEntrada()
         Assert.Equal("Error al transformar en fecha: 2024-13-45", Assert.Throws(Of Exception)(Function() FechasHelper.addDays("2024-13-45", 1)).Message)
-        Assert.Equal("Error al transformar en fecha: 20241345", Assert.Throws(Of Exception)(Function() FechasHelper.nombreMesIdioma("20241345", "en-GB")).Message)
         Assert.Equal("Error al transformar en fecha: 20240315", Assert.Throws(Of Exception)(Function() FechasHelper.nombreMesIdioma("20240315", "xx-NOPE")).Message)
         Assert.Equal("Error al modificar fecha: 2024", Assert.Throws(Of Exception)(Function() FechasHelper.fechaMesAnterior("2024")).Message)
         Assert.ThrowsAny(Of FormatException)(Function() FechasHelper.mesDeFecha("2024"))

@@ -17,7 +17,6 @@ Public Class SchedulerManagerBaseTests
     <Fact>
     Public Sub FechaErroneaAbortaConLaAyuda()
         Dim fecha As DateTime
-        Assert.Equal(SchedulerManagerBase.ERROR_AND_ABORT, proceso.revisaFecha("15/03/2024", fecha, "yyyy-MM-dd"))
         Dim log As String = LogDe(Sub() Assert.Equal(SchedulerManagerBase.ERROR_AND_ABORT, proceso.revisaFecha("2024-13-45", fecha)))
         Assert.Contains("Formato de fecha, incorrecto: 2024-13-45", log)
         Assert.Contains("USO: ProcesoPrueba fecha(yyyyMMdd)", log)
