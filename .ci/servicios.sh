@@ -5,7 +5,7 @@ RAIZ="$(cd "$(dirname "${BASH_SOURCE[0]}")/.." && pwd)"
 RUN_DIR=/tmp/galrorix-servicios
 USUARIO_PRUEBA=galroprueba
 CLAVE_PRUEBA='Prueba.2024'
-PAQUETES="mono-complete xvfb xauth nginx mono-fastcgi-server4 postgresql openssh-server gcc libc6-dev libcrypt-dev"
+PAQUETES="curl mono-complete xvfb xauth nginx mono-fastcgi-server4 postgresql openssh-server gcc libc6-dev libcrypt-dev"
 
 instalar_paquetes() {
     if ! dpkg -s $PAQUETES >/dev/null 2>&1; then

@@ -78,7 +78,7 @@ Public Class Database
 
     Public Overrides Sub Process(tipo As ProcessType)
         For Each cubo As XElement In elemento.Elements("cube")
-            Cubes(cubo.@nombre).Process(tipo)
+            Call New Cube(cubo, guardar).Process(tipo)
         Next
         MyBase.Process(tipo)
     End Sub
