@@ -29,7 +29,11 @@ Public Class AnalysisServicesTests
     End Sub
 
     <Fact>
-    Public Sub UsuarioConClaveErroneaNoConecta()
+    Public Sub UsuarioConClaveProcesaYConClaveErroneaNoConecta()
+        Dim antes As Date = AnalysisServicesHelper.obtenerFechaUltimoProcesoCubo("localhost", "Ventas", "Stock")
+        Threading.Thread.Sleep(20)
+        AnalysisServicesHelper.procesarCube("localhost", "Ventas", "Stock", USUARIO, CLAVE_USUARIO)
+        Assert.True(AnalysisServicesHelper.obtenerFechaUltimoProcesoCubo("localhost", "Ventas", "Stock") > antes)
         Dim log As String = LogDe(Sub() Assert.ThrowsAny(Of ComponentModel.Win32Exception)(Sub() AnalysisServicesHelper.procesarCube("localhost", "Ventas", "Ventas", USUARIO, "otra")))
         Assert.Contains("Conectando a: Provider=MSOLAP;Data Source=localhost;Initial Catalog=Ventas", log)
     End Sub

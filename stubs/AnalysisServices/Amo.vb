@@ -1,7 +1,9 @@
 ' Stand-in for AMO (Microsoft.AnalysisServices), which no package registry serves. It is not
 ' Analysis Services: it holds only the members AnalysisServicesHelper calls, reads the databases,
 ' cubes and dimensions of each Data Source from AnalysisServices.xml beside the program, and writes
-' each process time back into that file, so a later connection reads LastProcessed again.
+' each process time back into that file, so a later connection reads LastProcessed again. Like a
+' real server, which processes under its own account, it opens the file when the Server is made,
+' as the program's own user, so a connection as a logged-on user still keeps its process times.
 Imports System.Collections
 Imports System.Data.Common
 Imports System.IO
@@ -17,7 +19,7 @@ End Enum
 Public Class Server
     Implements IDisposable
 
-    Private ReadOnly fichero As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "AnalysisServices.xml")
+    Private ReadOnly fichero As New FileStream(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "AnalysisServices.xml"), FileMode.Open)
     Private documento As XDocument
 
     Public Property Databases As DatabaseCollection
@@ -27,10 +29,15 @@ Public Class Server
         documento = XDocument.Load(fichero)
         Dim servidor As XElement = documento.Root.Elements("servidor").FirstOrDefault(Function(s) s.@nombre = CStr(cadena("Data Source")))
         If servidor Is Nothing Then Throw New IOException("No se puede conectar al servidor " & CStr(cadena("Data Source")))
-        Databases = New DatabaseCollection(servidor, Sub() documento.Save(fichero))
+        Databases = New DatabaseCollection(servidor, Sub()
+                                                         fichero.SetLength(0)
+                                                         documento.Save(fichero)
+                                                         fichero.Flush()
+                                                     End Sub)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        fichero.Dispose()
         documento = Nothing
         Databases = Nothing
     End Sub
