@@ -15,7 +15,7 @@ Public Class BasicAuthMessageHandler
     Protected Overrides Function SendAsync(request As HttpRequestMessage, cancellationToken As CancellationToken) As Task(Of HttpResponseMessage)
         Try
             Dim header As HttpRequestHeaders = request.Headers
-            If (System.Web.HttpContext.Current.Session IsNot Nothing) Then Return MyBase.SendAsync(request, cancellationToken)
+            If System.Web.HttpContext.Current?.Session IsNot Nothing AndAlso System.Web.HttpContext.Current.User?.Identity?.IsAuthenticated Then Return MyBase.SendAsync(request, cancellationToken)
             If header.Authorization IsNot Nothing AndAlso header.Authorization.Scheme = "Basic" Then
                 Dim credentials As String = Encoding.UTF8.GetString(Convert.FromBase64String(header.Authorization.Parameter))
                 Dim user = ""
@@ -39,7 +39,7 @@ Public Class BasicAuthMessageHandler
             Return Task.FromResult(unauthorized)
         Catch ex As Exception
             Call LoggerHelper.Error("Excepción: " & ex.Message)
-            Return Nothing
+            Return Task.FromResult(New HttpResponseMessage(HttpStatusCode.Unauthorized) With {.RequestMessage = request})
         End Try
 
 

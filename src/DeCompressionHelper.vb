@@ -17,6 +17,7 @@ Friend Class DeCompressionHelper
                         input.Write(str, 0, str.Length)
                     Catch ex As Exception
                         Dim mess As String = ex.Message
+                        Throw
                     End Try
 
                 End Using

@@ -12,6 +12,7 @@ Public Class DeflateCompressionAttribute
         Dim content As Byte()
 
         Try
+            If actContext.Response Is Nothing Then Return
             content = If(actContext.Response.Content Is Nothing, Nothing, actContext.Response.Content.ReadAsByteArrayAsync().Result)
             Dim deflated = If(content Is Nothing, New Byte() {}, CompressionHelper.DeflateByte(content))
             actContext.Response.Content = New ByteArrayContent(deflated)
@@ -20,7 +21,7 @@ Public Class DeflateCompressionAttribute
             actContext.Response.Content.Headers.Add("Content-Type", "application/json")
             MyBase.OnActionExecuted(actContext)
         Catch ex As Exception
-            Throw ex
+            Throw
         End Try
     End Sub
 End Class

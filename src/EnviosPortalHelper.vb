@@ -51,7 +51,7 @@ Public Class EnviosPortalHelper
     End Function
 
     Public Async Function EnviarNotificacion(Id_Report As Integer, Fecha As String, Fichero As String) As Task(Of RespuestaDeliveries)
-        Return Await EnviarNotificacion(New PeticionDeliveries() With {.iD_Report = Id_Report, .Fecha = Fecha})
+        Return Await EnviarNotificacion(New PeticionDeliveries() With {.iD_Report = Id_Report, .Fecha = Fecha, .Fichero = If(String.IsNullOrEmpty(Fichero), New List(Of String), New List(Of String) From {Fichero})})
 
     End Function
 
@@ -71,7 +71,7 @@ Public Class EnviosPortalHelper
 
 
     Public Async Function EnviarEmail(Id_Report As Integer, Fecha As String, Fichero As String) As Task(Of RespuestaDeliveries)
-        Return Await EnviarEmail(New PeticionDeliveries() With {.iD_Report = Id_Report, .Fecha = Fecha})
+        Return Await EnviarEmail(New PeticionDeliveries() With {.iD_Report = Id_Report, .Fecha = Fecha, .Fichero = If(String.IsNullOrEmpty(Fichero), New List(Of String), New List(Of String) From {Fichero})})
     End Function
 
 

@@ -97,9 +97,7 @@ Public Class FechasHelper
         Dim aux As Integer
         Try
             aux = Month(Date.ParseExact(fecha, "yyyyMMdd", Nothing))
-            ' The name comes from the current thread culture, not from a fixed one, so its
-            ' language follows the culture the process runs under.
-            Return (CultureInfo.CurrentCulture.DateTimeFormat.GetMonthName(aux).ToUpper)
+            Return (ci.DateTimeFormat.GetMonthName(aux).ToUpper)
         Catch ex As Exception
             Throw New Exception("Error al transformar en fecha: " & fecha)
         End Try

@@ -65,10 +65,11 @@ Public Module FicherosRemotosHelper
                         ' The empty directory name puts the file at the root of the archive,
                         ' without its folder path.
                         zip.AddFile(archivo, "")
-                        ' Replace swaps every occurrence of extension in the whole path, not only
-                        ' the ending.
-                        zip.Save(archivo.Replace(extension, ".zip"))
-                        Return archivo.Replace(extension, ".zip")
+                        ' Only the ending extension, in any case, gives way to ".zip"; a file that
+                        ' does not end with it gets ".zip" added.
+                        Dim destino As String = If(archivo.EndsWith(extension, StringComparison.OrdinalIgnoreCase), archivo.Remove(archivo.Length - extension.Length), archivo) & ".zip"
+                        zip.Save(destino)
+                        Return destino
                     Else
                         zip.AddFile(archivo, "")
                         zip.Save(archivo & ".zip")

@@ -7,10 +7,10 @@ Public Module StringExtensions
     <Extension()>
     Function sustituyeString(query As String, parametro As String, valor As String) As String
         Dim parametroRegEx As String = String.Format("\@{0}\b", parametro)
-        If DBNull.Value.Equals(valor) Then
+        If valor Is Nothing Then
             query = Regex.Replace(query, parametroRegEx, "NULL")
         Else
-            query = Regex.Replace(query, parametroRegEx, "'" & valor.Replace("'", "''") & "'")
+            query = Regex.Replace(query, parametroRegEx, Function(m) "'" & valor.Replace("'", "''") & "'")
         End If
 
         Return query

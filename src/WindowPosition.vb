@@ -15,6 +15,7 @@ Public Class WindowPosition
                 rk = My.Computer.Registry.CurrentUser.CreateSubKey(regKeyName)
             End If
             rk.SetValue("WindowsPosition", String.Format("{0},{1},{2},{3},{4}", Integer.Parse(CStr(frm.WindowState)), rc.Left, rc.Top, rc.Width, rc.Height))
+            rk.Close()
         Catch ex As Exception
         End Try
     End Sub
@@ -36,6 +37,7 @@ Public Class WindowPosition
                         [frm].WindowState = CType(values(0), FormWindowState)
                     End If
                 End If
+                rk.Close()
             End If
         Catch ex As Exception
         End Try

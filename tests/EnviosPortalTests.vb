@@ -20,10 +20,10 @@ Public Class EnviosPortalTests
     <Fact>
     Public Sub NotificacionYEmailDevuelvenLaRespuesta()
         Dim envios As New EnviosPortalHelper()
-        Dim notificacion As RespuestaDeliveries = envios.EnviarNotificacion(8, "20240315", "").Result
+        Dim notificacion As RespuestaDeliveries = envios.EnviarNotificacion(8, "20240315", "ventas.csv").Result
         Assert.Equal(8, notificacion.ID_Report)
-        Assert.Equal("Recibido el informe 8 del 20240315 con 0 ficheros", notificacion.Message)
-        Assert.Equal(9, envios.EnviarEmail(9, "20240316", "").Result.ID_Report)
+        Assert.Equal("Recibido el informe 8 del 20240315 con 1 ficheros", notificacion.Message)
+        Assert.Equal("Recibido el informe 9 del 20240316 con 1 ficheros", envios.EnviarEmail(9, "20240316", "ventas.csv").Result.Message)
     End Sub
 
     <Fact>

@@ -12,6 +12,13 @@ Public Class FechasHelperTests
         Assert.Equal("20231231", FechasHelper.fechaFinAñoAnterior("20240315"))
         Assert.Equal("20250315", FechasHelper.fechaAñoProximo("20240315"))
         Assert.Equal("march", FechasHelper.nombreMesIngles("20240315"))
+        Dim cultura As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-GB")
+        Try
+            Assert.Equal("MARZO", FechasHelper.nombreMes("20240315"))
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = cultura
+        End Try
         Assert.Equal("Friday", FechasHelper.nombreDiaIngles("20240315"))
         Assert.Equal("2024-03-15", FechasHelper.formateaFechaParaSQLDate_String("20240315"))
         Assert.Equal("03", FechasHelper.mesDeFechaLargo("20240315"))

@@ -1,7 +1,7 @@
 Imports Ionic.Zip
 
 Public Class FicherosRemotosTests
-    Private ReadOnly carpeta As String = CarpetaDelUsuario("sub", "destino")
+    Private ReadOnly carpeta As String = CarpetaDelUsuario("sub", "destino", "informes.csv")
 
     Private Function Fichero(nombre As String, Optional contenido As String = "a;b") As String
         Dim ruta As String = Path.Combine(carpeta, nombre)
@@ -48,6 +48,9 @@ Public Class FicherosRemotosTests
         Using zip As ZipFile = ZipFile.Read(Path.Combine(carpeta, "ventas.zip"))
             Assert.Equal({"ventas.csv"}, zip.EntryFileNames)
         End Using
+        Dim mayo As String = Fichero(Path.Combine("informes.csv", "MAYO.CSV"))
+        Assert.Equal(Path.Combine(carpeta, "informes.csv", "MAYO.zip"), FicherosRemotosHelper.comprimirArchivoRemoto(mayo, "localhost", USUARIO, CLAVE_USUARIO, "localhost", ".csv"))
+        Assert.Equal("a;b", File.ReadAllText(mayo))
         Dim x As String = Fichero("x.csv")
         Assert.Equal(x & ".zip", FicherosRemotosHelper.comprimirArchivoRemoto(x, "localhost", USUARIO, CLAVE_USUARIO, "localhost"))
         Using zip As ZipFile = ZipFile.Read(x & ".zip")

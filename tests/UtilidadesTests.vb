@@ -4,6 +4,7 @@ Public Class UtilidadesTests
     <Fact>
     Public Sub SustitucionesDeTextoSql()
         Assert.Equal("SELECT * FROM t WHERE a = 'O''Brien' AND b = @ab", "SELECT * FROM t WHERE a = @a AND b = @ab".sustituyeString("a", "O'Brien"))
+        Assert.Equal("a = 'US$0.99' AND b = NULL", "a = @a AND b = @b".sustituyeString("a", "US$0.99").sustituyeString("b", Nothing))
         Assert.Equal("x = 1.5", "x = @v".sustituyeDecimal("v", 1.5))
         Assert.Equal("Hola Mundo", "hOLA mundo".ToCamelCase())
         Assert.Null("".ToCamelCase())

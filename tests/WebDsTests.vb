@@ -66,6 +66,9 @@ Public Class WebDsTests
             Assert.Equal({"deflate"}, respuesta.Content.Headers.ContentEncoding)
             Dim json As String = Encoding.UTF8.GetString(DeCompressionHelper.InflateByte(respuesta.Content.ReadAsByteArrayAsync().Result))
             Assert.StartsWith("{""T"":[{""fecha"":""2024-03-01", json)
+            peticion.sql = EncryptDecryptHelper.EncryptWord("SELECT * FROM no_existe")
+            Dim fallo As String = cliente.PostAsJsonAsync("Querys/MyReader", peticion).Result.Content.ReadAsStringAsync().Result
+            Assert.Contains("no_existe", fallo)
         End Using
     End Sub
 End Class
