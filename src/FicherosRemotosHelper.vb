@@ -2,7 +2,6 @@ Imports System.IO
 Imports log4net
 Imports Renci.SshNet
 Imports Ionic.Zip
-Imports System.Security.Principal
 
 Namespace GalroRix
 ''' <summary>
@@ -13,8 +12,6 @@ Namespace GalroRix
 Public Module FicherosRemotosHelper
 
     Public Sub copiarFichero(origen$, destino$, servidorDestino$, usuarioDestino$, contraseñaDestino$, equipoNombre$)
-        Dim currentIdentity As WindowsIdentity = WindowsIdentity.GetCurrent()
-        Dim impersonationContext As WindowsImpersonationContext = Nothing
         Try
             Using impersonation As Impersonator = Impersonator.Access(servidorDestino, equipoNombre, usuarioDestino, contraseñaDestino)
                 ' A missing origen is skipped silently: no copy, no log entry and no exception.
@@ -24,17 +21,13 @@ Public Module FicherosRemotosHelper
                 End If
             End Using
         Catch ex As Exception
-            LoggerHelper.Error($"{$"Error copiando archivo {origen} al {servidorDestino} en {destino}"} - {ex.Message}")
+            LoggerHelper.Error($"Error copiando archivo {origen} al {servidorDestino} en {destino} - {ex.Message}")
             Throw ex
-        Finally
-            If impersonationContext IsNot Nothing Then impersonationContext.Undo()
         End Try
     End Sub
 
     Public Sub moverFichero(origen As String, destino As String, servidorDestino As String, usuarioDestino As String,
                             contraseñaDestino As String, equipoNombre As String)
-        Dim currentIdentity As WindowsIdentity = WindowsIdentity.GetCurrent()
-        Dim impersonationContext As WindowsImpersonationContext = Nothing
         Try
             Using impersonation As Impersonator = Impersonator.Access(servidorDestino, equipoNombre, usuarioDestino, contraseñaDestino)
                 ' File.Move throws IOException when destino already exists, because there is no
@@ -42,10 +35,8 @@ Public Module FicherosRemotosHelper
                 File.Move(origen, destino)
             End Using
         Catch ex As Exception
-            LoggerHelper.Error($"{$"Error moviendo archivo {origen} al servidor {servidorDestino} en {destino}"} - {ex.Message}")
+            LoggerHelper.Error($"Error moviendo archivo {origen} al servidor {servidorDestino} en {destino} - {ex.Message}")
             Throw ex
-        Finally
-            If impersonationContext IsNot Nothing Then impersonationContext.Undo()
         End Try
     End Sub
 
@@ -58,7 +49,6 @@ Public Module FicherosRemotosHelper
                                            contraseñaDestino As String, equipoNombre As String,
                                            Optional extension As String = "") As String
         Try
-            Dim currentIdentity As WindowsIdentity = WindowsIdentity.GetCurrent()
             Using zip As New ZipFile
                 Using impersonation As Impersonator = Impersonator.Access(servidorDestino, equipoNombre, usuarioDestino, contraseñaDestino)
                     If extension <> "" Then
@@ -123,8 +113,6 @@ Public Module FicherosRemotosHelper
 
     Public Sub eliminarFichero(origen As String, destino As String, servidorDestino As String, usuarioDestino As String,
                                contraseñaDestino As String, equipoNombre As String)
-        Dim currentIdentity As WindowsIdentity = WindowsIdentity.GetCurrent()
-        Dim impersonationContext As WindowsImpersonationContext = Nothing
         Try
             Using impersonation As Impersonator = Impersonator.Access(servidorDestino, equipoNombre, usuarioDestino,
                                                                      contraseñaDestino)
@@ -134,10 +122,8 @@ Public Module FicherosRemotosHelper
             End Using
         Catch ex As Exception
             LoggerHelper.Error(
-                $"{$"Error eliminando el archivo {origen} al servidor MSIWEB en {destino}"} - {ex.Message}")
+                $"Error eliminando el archivo {origen} al servidor MSIWEB en {destino} - {ex.Message}")
             Throw ex
-        Finally
-            If impersonationContext IsNot Nothing Then impersonationContext.Undo()
         End Try
     End Sub
 
@@ -167,7 +153,7 @@ Public Module FicherosRemotosHelper
                 End If
             End Using
         Catch ex As Exception
-            LoggerHelper.Error($"{""}")
+            LoggerHelper.Error("")
             Throw ex
         End Try
     End Function
