@@ -5,8 +5,8 @@ Friend Class DeCompressionHelper
     ''' <summary>
     ''' 解
     '''	</summary>
-    Public Shared Function InflateByte(str() As Byte) As Byte()
-        If str Is Nothing Then
+    Public Shared Function InflateByte(data() As Byte) As Byte()
+        If data Is Nothing Then
             Return Nothing
         End If
         Using output As New MemoryStream()
@@ -14,16 +14,14 @@ Friend Class DeCompressionHelper
             Try
                 Using input As New DeflateStream(output, CompressionMode.Decompress, CompressionLevel.BestSpeed)
                     Try
-                        input.Write(str, 0, str.Length)
+                        input.Write(data, 0, data.Length)
                     Catch ex As Exception
-                        Dim mess As String = ex.Message
                         Throw
                     End Try
 
                 End Using
                 Return output.ToArray()
             Catch ex As Exception
-                Dim mess As String = ex.Message
                 Throw
             End Try
 
