@@ -3,8 +3,8 @@ Imports Microsoft.Win32
 Namespace GalroRix
 Public Class WindowPosition
 
-    Public Shared Sub SaveWindowPosition(ByVal [frm] As Form, Optional ByVal regKeyName As String = Nothing)
-        Dim rc As Rectangle = If(CInt(frm.WindowState) = 0, frm.DesktopBounds, frm.RestoreBounds)
+    Public Shared Sub SaveWindowPosition(ByVal frm As Form, Optional ByVal regKeyName As String = Nothing)
+        Dim rc As Rectangle = If(frm.WindowState = FormWindowState.Normal, frm.DesktopBounds, frm.RestoreBounds)
         Dim rk As RegistryKey = Nothing
         If regKeyName Is Nothing Then
             regKeyName = "Software\" & frm.GetType.Namespace & "\" & frm.Name
@@ -14,13 +14,13 @@ Public Class WindowPosition
             If rk Is Nothing Then
                 rk = My.Computer.Registry.CurrentUser.CreateSubKey(regKeyName)
             End If
-            rk.SetValue("WindowsPosition", String.Format("{0},{1},{2},{3},{4}", Integer.Parse(CStr(frm.WindowState)), rc.Left, rc.Top, rc.Width, rc.Height))
+            rk.SetValue("WindowsPosition", String.Format("{0},{1},{2},{3},{4}", CInt(frm.WindowState), rc.Left, rc.Top, rc.Width, rc.Height))
             rk.Close()
         Catch ex As Exception
         End Try
     End Sub
 
-    Public Shared Sub RestoreWindowPosition(ByVal [frm] As Form, Optional ByVal regKeyName As String = Nothing)
+    Public Shared Sub RestoreWindowPosition(ByVal frm As Form, Optional ByVal regKeyName As String = Nothing)
         If regKeyName Is Nothing Then
             regKeyName = "Software\" & frm.GetType.Namespace & "\" & frm.Name
         End If
@@ -33,8 +33,8 @@ Public Class WindowPosition
                 If Not String.IsNullOrEmpty(strPos) Then
                     values = strPos.Split(New Char() {","c}, StringSplitOptions.RemoveEmptyEntries).Select(Function(s) Integer.Parse(s)).ToList()
                     If values.Count = 5 Then
-                        [frm].SetBounds(values(1), values(2), values(3), values(4))
-                        [frm].WindowState = CType(values(0), FormWindowState)
+                        frm.SetBounds(values(1), values(2), values(3), values(4))
+                        frm.WindowState = CType(values(0), FormWindowState)
                     End If
                 End If
                 rk.Close()
