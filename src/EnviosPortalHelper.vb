@@ -11,7 +11,7 @@ Public Class EnviosPortalHelper
     Public Shared Function JsonToRespuestaDeliveries(ByVal response As HttpResponseMessage) As RespuestaDeliveries
         Try
             ' Blocks on the body read and throws if the JSON does not match RespuestaDeliveries.
-            Return JsonConvert.DeserializeObject(response.Content.ReadAsStringAsync().Result.ToString(), GetType(RespuestaDeliveries))
+            Return JsonConvert.DeserializeObject(response.Content.ReadAsStringAsync().Result, GetType(RespuestaDeliveries))
         Catch ex As Exception
             Throw
         End Try

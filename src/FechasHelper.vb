@@ -164,13 +164,11 @@ Public Class FechasHelper
     ''' <returns>String con el nombre del día en idioma inglés</returns>
     ''' <remarks></remarks>
     Public Shared Function nombreDiaIngles(ByVal fecha As String) As String
-        Dim aux As Integer
         Dim cinew As New CultureInfo("en-GB")
         Try
             ' The day name always comes from en-GB, whatever the thread culture. For example,
             ' "20240315" gives "Friday".
-            aux = CInt(Date.ParseExact(fecha, "yyyyMMdd", Nothing).DayOfWeek)
-            Return cinew.DateTimeFormat.GetDayName(CType(aux, DayOfWeek))
+            Return cinew.DateTimeFormat.GetDayName(Date.ParseExact(fecha, "yyyyMMdd", Nothing).DayOfWeek)
         Catch ex As Exception
             Throw New Exception("Error al transformar en fecha: " & fecha)
         End Try
@@ -178,11 +176,9 @@ Public Class FechasHelper
     End Function
 
     Public Shared Function nombreDiaIngles(ByVal fecha As Date) As String
-        Dim aux As Integer
         Dim cinew As New CultureInfo("en-GB")
         Try
-            aux = CInt(fecha.DayOfWeek)
-            Return cinew.DateTimeFormat.GetDayName(CType(aux, DayOfWeek))
+            Return cinew.DateTimeFormat.GetDayName(fecha.DayOfWeek)
         Catch ex As Exception
             Throw New Exception("Error al transformar en fecha: " & fecha.ToString("yyyyMMdd"))
         End Try
